@@ -104,16 +104,43 @@ Public Class DAC
     End Property
 
     Private Sub Calcula10()
-
+        ' Pesos 2, 1, 2, 1 ... a partir do dígito mais à direita; um produto acima de 9 conta
+        ' como a soma de seus dígitos.
+        Dim Digitos As String = Fix(vEntrada).ToString("0")
+        Dim Soma As Integer = 0
+        Dim Peso As Integer = 2
+        For i As Integer = Digitos.Length - 1 To 0 Step -1
+            Dim Produto As Integer = CInt(Val(Digitos(i))) * Peso
+            If Produto > 9 Then Produto -= 9
+            Soma += Produto
+            Peso = 3 - Peso
+        Next
+        vSaida = ((10 - Soma Mod 10) Mod 10).ToString()
     End Sub
 
     Private Sub Calcula11()
-
+        Dim DV As Integer = 11 - SomaPesos2a9() Mod 11
+        If DV >= 10 Then DV = 0
+        vSaida = DV.ToString()
     End Sub
 
     Private Sub Calcula100()
-
+        vSaida = ((100 - SomaPesos2a9() Mod 100) Mod 100).ToString("00")
     End Sub
+
+    ''' <summary>
+    ''' Soma dos produtos com pesos de 2 a 9 (e de novo 2) a partir do dígito mais à direita.
+    ''' </summary>
+    Private Function SomaPesos2a9() As Integer
+        Dim Digitos As String = Fix(vEntrada).ToString("0")
+        Dim Soma As Integer = 0
+        Dim Peso As Integer = 2
+        For i As Integer = Digitos.Length - 1 To 0 Step -1
+            Soma += CInt(Val(Digitos(i))) * Peso
+            Peso = If(Peso = 9, 2, Peso + 1)
+        Next
+        Return Soma
+    End Function
 
     Dim vEntrada As Double
     Dim vSaida As String

@@ -109,8 +109,65 @@ Public Class Extenso
 
 #Region " Métodos públicos"
     Private Sub Converte()
-
+        Dim Valor As Decimal = Math.Abs(CDec(vEntrada))
+        Dim Inteiro As Long = CLng(Decimal.Truncate(Valor))
+        Dim Centavos As Integer = CInt(Decimal.Round((Valor - Inteiro) * 100))
+        If Not vTipoDinheiro Then
+            vSaida = If(Inteiro = 0, "zero", Inteiros(Inteiro))
+        ElseIf Inteiro = 0 And Centavos > 0 Then
+            vSaida = Centena(Centavos) & If(Centavos = 1, " centavo", " centavos")
+        Else
+            vSaida = If(Inteiro = 0, "zero", Inteiros(Inteiro))
+            ' "de reais" depois de milhões ou bilhões redondos
+            If Inteiro >= 1000000 And Inteiro Mod 1000000 = 0 Then vSaida &= " de"
+            vSaida &= If(Inteiro = 1, " real", " reais")
+            If Centavos > 0 Then vSaida &= " e " & Centena(Centavos) & If(Centavos = 1, " centavo", " centavos")
+        End If
     End Sub
+
+    ''' <summary>
+    ''' Bilhões, milhões, milhares e unidades; "e" junta o último grupo quando ele é menor que
+    ''' 100 ou uma centena redonda.
+    ''' </summary>
+    Private Function Inteiros(ByVal Valor As Long) As String
+        Dim Grupos() As Integer = {CInt(Valor \ 1000000000 Mod 1000), CInt(Valor \ 1000000 Mod 1000), CInt(Valor \ 1000 Mod 1000), CInt(Valor Mod 1000)}
+        Dim Partes As New List(Of String)
+        Dim Ultimo As Integer = 0
+        For i As Integer = 0 To 3
+            If Grupos(i) = 0 Then Continue For
+            Select Case i
+                Case 0, 1
+                    Partes.Add(Centena(Grupos(i)) & " " & Numeros(37 + i) & If(Grupos(i) = 1, "ão", "ões"))
+                Case 2
+                    Partes.Add(If(Grupos(i) = 1, Numeros(39), Centena(Grupos(i)) & " " & Numeros(39)))
+                Case Else
+                    Partes.Add(Centena(Grupos(i)))
+            End Select
+            Ultimo = Grupos(i)
+        Next
+        Dim Texto As String = Partes(Partes.Count - 1)
+        If Partes.Count > 1 Then
+            Texto = String.Join(" ", Partes.GetRange(0, Partes.Count - 1)) & If(Ultimo < 100 Or Ultimo Mod 100 = 0, " e ", " ") & Texto
+        End If
+        Return Texto
+    End Function
+
+    ''' <summary>
+    ''' Um número de 1 a 999.
+    ''' </summary>
+    Private Function Centena(ByVal Valor As Integer) As String
+        If Valor = 100 Then Return Numeros(28)
+        Dim Partes As New List(Of String)
+        Dim Resto As Integer = Valor Mod 100
+        If Valor >= 200 Then Partes.Add(Numeros(27 + Valor \ 100))
+        If Valor > 100 And Valor < 200 Then Partes.Add("cento")
+        If Resto > 0 And Resto < 20 Then Partes.Add(Numeros(Resto))
+        If Resto >= 20 Then
+            Partes.Add(Numeros(18 + Resto \ 10))
+            If Resto Mod 10 > 0 Then Partes.Add(Numeros(Resto Mod 10))
+        End If
+        Return String.Join(" e ", Partes)
+    End Function
 #End Region
 
 #Region " Declarações Privadas "

@@ -80,7 +80,7 @@ Public Class FuncoesGerais
     ''' <remarks>Garante sempre um valor de data, para strings como "dd/mm/" e "dd/mm".</remarks>
     Public Function CToD(ByVal Texto As String) As Date
         Dim StrTeste As String
-        StrTeste = Format$(Texto, "dd/mm/yyyy")
+        StrTeste = Texto
         If Right$(StrTeste, 1) = "/" Then StrTeste = StrTeste & "01"
         If Len(StrTeste) = 4 Then StrTeste = StrTeste & "1"
         ' Empty input falls back to today's date.

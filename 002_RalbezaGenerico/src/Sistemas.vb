@@ -395,7 +395,8 @@ Public Class Texto
       Dim vSaiStr() As String = {""}
       Dim I As Integer = 0
       Dim oConx As New ConverteBasesNumericas
-      ' Seta automaticamente entradas com tamanho fixo 1 para o formato ASCII
+      ' Seta automaticamente entradas com tamanho fixo 1 para o formato ASCII (só nesta conversão)
+      Dim vTamanho As Integer = Me.vTamanho
       If fEntrada = Formatos.ASCII Then
         vTamanho = 1
       End If
