@@ -92,3 +92,37 @@ Public Class CEPPesquisaTestes
         Assert.Equal("NOVA IGUAÇU / LOCAL # CTC NOVA IGUAÇU", P.PlanoMaquinaNome(36))
     End Sub
 End Class
+
+Public Class CEPFormatoEPlanoTestes
+    <Fact>
+    Public Sub DefineLogradouroEmMaiusculasESemAcentos()
+        Dim C As New CEP(BaseCEP.Arquivo())
+        C.PesquisaLogradouro = "Sao Jose"
+        Dim L As CEP.Logradouro = C.DefineLogradouro(0, True, False)
+        Assert.Equal("RUA SAO JOSE", L.Endereco)
+        Assert.Equal("CENTRO", L.BairroInicio)
+        C.LetrasMaiusculas = False
+        C.LetrasAcentuadas = True
+        C.LogradouroIndice = 0
+        Assert.Equal("Rua São José", C.LogradouroAtual.Endereco)
+    End Sub
+
+    <Fact>
+    Public Sub PlanoMaquinaReduzidoResolveOCEP()
+        Dim P As New CEP.PlanoMaquina("20040020")
+        Assert.Equal(3, P.PMCodigo)
+        Assert.Equal("CIDADE NOVA - CID / LOCAL", P.PMDescricao)
+        Assert.Equal("CIDADE NOVA - CID / LOCAL", P.PMEtiqueta)
+        Assert.Equal("CIDADE NOVA - CID / LOCAL", P.PMCentralizador)
+        Assert.Equal("20000-000", P.PMInicio)
+        Assert.Equal("20699-999", P.PMFim)
+        Assert.Equal(8, P.PlanoMaquinaFaixa("23800-000"))
+        Assert.Equal("NOVA IGUAÇU / ESTADUAL", P.PMEtiqueta)
+        Assert.Equal("BENFICA B / LOCAL", P.PlanoMaquinaNome("22770-000"))
+        Assert.Equal("NOVA IGUAÇU / LOCAL", P.PlanoMaquinaNome(7))
+        Assert.Equal(0, P.PlanoMaquinaFaixa("01310-000"))
+        Assert.Equal("", P.PlanoMaquinaNome("123"))
+        Assert.Equal(8, P.PlanoDeMaquinaDirecoes.Rows.Count)
+        Assert.Equal(19, P.PlanoDeMaquinaFaixas.Rows.Count)
+    End Sub
+End Class

@@ -67,7 +67,9 @@ Public Class frmCEP
         Obj.CriterioBairro = True
         Obj.CriterioLocalidade = True
         Obj.CriterioUF = True
-        Grade.DataSource = Obj.ListaLogradouros
+        Obj.PesquisaLogradouro = String.Empty
+        tbLog = Obj.ListaLogradouros
+        Grade.DataSource = tbLog
         FormataLogradouro()
     End Sub
 
@@ -113,7 +115,10 @@ Public Class frmCEP
             If txtLogradouro.Text.Length = 9 Then
                 ' A nine-character entry like "12345-678" counts as a code if positions 0-4 and
                 ' 6-8 are digits. The separator character itself is not checked.
-                If IsNumeric(txtLogradouro.Text.Substring(0, 5) & txtLogradouro.Text.Substring(6, 3)) Then PesquisaCEP()
+                If IsNumeric(txtLogradouro.Text.Substring(0, 5) & txtLogradouro.Text.Substring(6, 3)) Then
+                    PesquisaCEP()
+                    Exit Sub
+                End If
             End If
             PesquisaLogradouros()
         End If
@@ -134,7 +139,7 @@ Public Class frmCEP
         If Grade.Columns.Count < 12 Or tbLog.Rows.Count = 0 Then
             Exit Sub
         End If
-        TempLog = Obj.DefineLogradouro(e.RowIndex, chkMaiusculas.Checked, chkAcentua.Checked)
+        TempLog = Obj.DefineLogradouro(e.RowIndex, chkMaiusculas.Checked, Not chkAcentua.Checked)
         ' The trailing ", " leaves room for the house number. Grade_KeyDown puts the caret after
         ' it.
         txtEndereco.Text = TempLog.Endereco & ", "

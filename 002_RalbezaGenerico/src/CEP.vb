@@ -460,6 +460,15 @@ Partial Public Class CEP
     End Sub
 
     ''' <summary>
+    ''' Aplica as opções LetrasMaiusculas e LetrasAcentuadas a um texto do logradouro.
+    ''' </summary>
+    Private Function FormataTexto(ByVal Valor As String) As String
+        If Not vAcentuadas Then Valor = New Texto().Desacentua(Valor)
+        If vMaiusculas Then Valor = Valor.ToUpper()
+        Return Valor
+    End Function
+
+    ''' <summary>
     ''' Any negative index clears every field to empty or 0. Null text columns become "" through
     ''' &amp; "", and null codes become 0. Codigo has no null guard.
     ''' </summary>
@@ -470,21 +479,21 @@ Partial Public Class CEP
             DR = DS.Tables("Logradouros").Rows(Indice)
             ' Define as propriedades
             vLogradouro.Codigo = DR.Item("Codigo")
-            vLogradouro.BairroFim = DR.Item("BairroFim") & ""
-            vLogradouro.BairroFimAbrev = DR.Item("BairroFimAbrev") & ""
+            vLogradouro.BairroFim = FormataTexto(DR.Item("BairroFim") & "")
+            vLogradouro.BairroFimAbrev = FormataTexto(DR.Item("BairroFimAbrev") & "")
             vLogradouro.BairroFimCodigo = IIf(IsDBNull(DR.Item("BairroFimCodigo")), 0, DR.Item("BairroFimCodigo"))
-            vLogradouro.BairroInicio = DR.Item("BairroIni") & ""
-            vLogradouro.BairroInicioAbrev = DR.Item("BairroIniAbrev") & ""
+            vLogradouro.BairroInicio = FormataTexto(DR.Item("BairroIni") & "")
+            vLogradouro.BairroInicioAbrev = FormataTexto(DR.Item("BairroIniAbrev") & "")
             vLogradouro.BairroInicioCodigo = IIf(IsDBNull(DR.Item("BairroIniCodigo")), 0, DR.Item("BairroIniCodigo"))
             vLogradouro.CEP = DR.Item("CEP") & ""
-            vLogradouro.Complemento = DR.Item("Complemento") & ""
+            vLogradouro.Complemento = FormataTexto(DR.Item("Complemento") & "")
             ' Type and name joined by a space: "Rua" and "X" give "Rua X".
-            vLogradouro.Endereco = DR.Item("Tipo") + " " + DR.Item("Logradouro") & ""
-            vLogradouro.Localidade = DR.Item("Localidade") & ""
+            vLogradouro.Endereco = FormataTexto(DR.Item("Tipo") + " " + DR.Item("Logradouro") & "")
+            vLogradouro.Localidade = FormataTexto(DR.Item("Localidade") & "")
             vLogradouro.LocalidadeCodigo = IIf(IsDBNull(DR.Item("LocalidadeCodigo")), 0, DR.Item("LocalidadeCodigo"))
-            vLogradouro.Logradouro = DR.Item("Logradouro") & ""
-            vLogradouro.Tipo = DR.Item("Tipo") & ""
-            vLogradouro.UF = DR.Item("UF") & ""
+            vLogradouro.Logradouro = FormataTexto(DR.Item("Logradouro") & "")
+            vLogradouro.Tipo = FormataTexto(DR.Item("Tipo") & "")
+            vLogradouro.UF = FormataTexto(DR.Item("UF") & "")
         Else
             vLogradouro.Codigo = 0
             vLogradouro.BairroFim = String.Empty

@@ -209,6 +209,7 @@ Partial Public Class CEP
                         vPMaquinaCodigo = Pesquisa.Item(0)("Centralizado")
                         vPMaquinaCEPInicio = Pesquisa.Item(0)("Inicio")
                         vPMaquinaCEPFim = Pesquisa.Item(0)("Fim")
+                        Call LocalizaNome(vPMaquinaCodigo)
                         vPMaquinaEtiqueta = vPMaquinaNome
                         vPMaquinaCentralizador = vPMaquinaNome
                     Case Else
