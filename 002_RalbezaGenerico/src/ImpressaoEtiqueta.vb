@@ -8,7 +8,7 @@ Public Class ImpressaoEtiqueta
     ''' <summary>
     ''' String contendo uma linha da etiqueta sendo construída (só uma coluna)
     ''' </summary>
-    Private vLinha(5) As String
+    Private vLinha(4) As String
 
     ''' <summary>
     ''' Número de etiquetas em paralelo (carreiras)
@@ -104,6 +104,7 @@ Public Class ImpressaoEtiqueta
         ' A negative Margem keeps the default 0 instead of throwing as the property setter would.
         If Margem >= 0 Then Me.Margem = Margem
         vPorta = Porta
+        P.Inicio(vPorta)
     End Sub
     ''' <summary>
     ''' Cria novo impresso de etiquetas com as dimensões informadas em formato com ou sem compressão das letras.
@@ -126,6 +127,7 @@ Public Class ImpressaoEtiqueta
         If Margem >= 0 Then Me.Margem = Margem
         Me.Comprimido = Comprimido
         vPorta = Porta
+        P.Inicio(vPorta)
     End Sub
     ''' <summary>
     ''' Numero de linhas úteis para a etiqueta
@@ -415,8 +417,8 @@ Public Class ImpressaoEtiqueta
     Public Sub Inicia()
         Dim Etiqueta As Integer
 
-        ' The test file is deleted here when ModoTeste is on. The constructors run Inicia before
-        ' ModoTeste can be set, so Inicia has to be called after setting it.
+        ' The test file is deleted once, when the test run starts: here, or at the first row
+        ' written in ModoTeste.
         If vModoTeste And vModoTesteIniciado = False Then Call IniciaModoTeste()
 
         ' ReDim without Preserve drops any buffered lines.
@@ -454,6 +456,7 @@ Public Class ImpressaoEtiqueta
     Private Sub ImprimeCarreira()
         Dim nCont As Integer = 0
         If vModoTeste Then
+            If vModoTesteIniciado = False Then Call IniciaModoTeste()
             ' Opens in append mode and closes again after each row, so every printed row reaches
             ' the disk at once.
             Dim nArqTeste As New System.IO.StreamWriter(vArqTeste, True)
@@ -475,15 +478,16 @@ Public Class ImpressaoEtiqueta
             For nCont = 0 To vEntreLinhas
                 P.ImprimeMaisLF("")
             Next nCont
-            ' Clears the buffer and the cursor, so the next label starts a new row.
-            Call Inicia()
         End If
+        ' Clears the buffer and the cursor, so the next label starts a new row.
+        Call Inicia()
     End Sub
     ''' <summary>
     ''' Destrói o arquivo de teste se existir
     ''' </summary>
     Private Sub IniciaModoTeste()
         If System.IO.File.Exists(vArqTeste) Then System.IO.File.Delete(vArqTeste)
+        vModoTesteIniciado = True
     End Sub
 #End Region
 
