@@ -135,7 +135,7 @@ Public Class SMS
     End If
   End Sub
   Public Function DefineSMSC(ByVal Codigo As String) As String
-
+    NumeroSMSC = Codigo
     Return vRetorno
   End Function
   Public Property NumeroSMSC() As String
