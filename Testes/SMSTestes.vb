@@ -1,16 +1,16 @@
-''' <summary>Starts the modem stand-in (stubs/Modem) on a pseudo-terminal and stops it at the end.</summary>
-Public Class Modem
+''' <summary>A stand-in program of stubs/ run by Mono for one test: its first line of output is read, and it is stopped at the end.</summary>
+Public MustInherit Class ProgramaStandIn
     Implements IDisposable
-    Public ReadOnly Porta As String
     Public ReadOnly Log As String = Path.GetTempFileName()
+    Protected ReadOnly PrimeiraLinha As String
     Private Processo As Process
 
-    Public Sub New(ByVal Ucs2 As Boolean)
-        Dim Inicio As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ModemGSM.exe") & """ --log """ & Log & """" & If(Ucs2, " --ucs2", ""))
+    Protected Sub New(ByVal Programa As String, ByVal Argumentos As String)
+        Dim Inicio As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Programa) & """ --log """ & Log & """ " & Argumentos)
         Inicio.UseShellExecute = False
         Inicio.RedirectStandardOutput = True
         Processo = Process.Start(Inicio)
-        Porta = Processo.StandardOutput.ReadLine()
+        PrimeiraLinha = Processo.StandardOutput.ReadLine()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -18,6 +18,21 @@ Public Class Modem
         Processo.WaitForExit()
         File.Delete(Log)
     End Sub
+End Class
+
+''' <summary>The modem stand-in (stubs/Modem) on a pseudo-terminal; Porta is its serial side.</summary>
+Public Class Modem
+    Inherits ProgramaStandIn
+
+    Public Sub New(ByVal Ucs2 As Boolean)
+        MyBase.New("ModemGSM.exe", If(Ucs2, "--ucs2", ""))
+    End Sub
+
+    Public ReadOnly Property Porta As String
+        Get
+            Return PrimeiraLinha
+        End Get
+    End Property
 End Class
 
 Public Class SMSTestes

@@ -1,37 +1,31 @@
 ''' <summary>
-''' Starts the phone servers' stand-in (stubs/Telefonia) on a free loopback port, as the proxy of
-''' this process; its certificate comes from stubs/Telefonia/prepara.sh.
+''' The phone servers' stand-in (stubs/Telefonia) on a free loopback port, as the proxy of this
+''' process; its certificate comes from stubs/Telefonia/prepara.sh.
 ''' </summary>
 Public Class ServidorTelefonia
-    Implements IDisposable
+    Inherits ProgramaStandIn
     Public Const Credencial As String = "CREDENCIAL-TESTE", Token As String = "TOKEN-TESTE"
-    Public ReadOnly Log As String = Path.GetTempFileName()
-    Private Processo As Process
 
     Public Sub New()
+        MyBase.New("ServidorTelefonia.exe", String.Format("--porta {0} --dados ""{1}"" --certificado ""{2}"" --credencial {3} --token {4}",
+            PortaLivre(), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "operadoras.txt"), Certificado(), Credencial, Token))
+        Environment.SetEnvironmentVariable("http_proxy", "http://" & PrimeiraLinha.Substring(PrimeiraLinha.LastIndexOf(" "c) + 1))
+    End Sub
+
+    Private Shared Function PortaLivre() As Integer
         Dim Livre As New Sockets.TcpListener(IPAddress.Loopback, 0)
         Livre.Start()
-        Dim Porta As Integer = CType(Livre.LocalEndpoint, IPEndPoint).Port
+        PortaLivre = CType(Livre.LocalEndpoint, IPEndPoint).Port
         Livre.Stop()
+    End Function
+
+    Private Shared Function Certificado() As String
         Dim Raiz As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(Raiz, "stubs"))
             Raiz = Path.GetDirectoryName(Raiz.TrimEnd("/"c))
         Loop
-        Dim Pasta As String = AppDomain.CurrentDomain.BaseDirectory
-        Dim Inicio As New ProcessStartInfo("mono", String.Format("""{0}"" --porta {1} --dados ""{2}"" --certificado ""{3}"" --credencial {4} --token {5} --log ""{6}""",
-            Path.Combine(Pasta, "ServidorTelefonia.exe"), Porta, Path.Combine(Pasta, "operadoras.txt"), Path.Combine(Raiz, "stubs/Telefonia/certs/servidor.pfx"), Credencial, Token, Log))
-        Inicio.UseShellExecute = False
-        Inicio.RedirectStandardOutput = True
-        Processo = Process.Start(Inicio)
-        Processo.StandardOutput.ReadLine()
-        Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & Porta)
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Processo.Kill()
-        Processo.WaitForExit()
-        File.Delete(Log)
-    End Sub
+        Return Path.Combine(Raiz, "stubs/Telefonia/certs/servidor.pfx")
+    End Function
 End Class
 
 Public Class TelefoneTestes
