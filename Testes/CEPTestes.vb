@@ -14,6 +14,18 @@ Public Class CEPTestes
         C.PesquisaLocalidadeCodigo = 7043
         Assert.Contains("Copacabana", C.ListaBairros.Rows.Cast(Of DataRow).Select(Function(R) CStr(R("Nome"))))
     End Sub
+
+    <Fact>
+    Public Sub CodigosDaoOsNomesDaCidadeEDoBairro()
+        Dim C As New CEP(BaseCEP.Arquivo())
+        C.PesquisaUF = "RJ"
+        C.PesquisaLocalidadeCodigo = 6915
+        Assert.Equal("Niterói", C.PesquisaLocalidadeNome)
+        C.PesquisaBairroCodigo = 11880
+        Assert.Equal("Icaraí", C.PesquisaBairroNome)
+        C.PesquisaBairroCodigo = 12205
+        Assert.Equal(String.Empty, C.PesquisaBairroNome)
+    End Sub
 End Class
 
 Public Class CEPPesquisaTestes

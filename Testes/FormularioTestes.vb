@@ -33,6 +33,18 @@ Public Class FormularioTestes
     End Sub
 
     <Fact>
+    Public Sub CidadeListaOsBairrosDepoisDeUmEstadoSemCidades()
+        Evento("frmCEP2_Load")
+        Evento("frmCEP2_Activated")
+        Dim UF As ComboBox = Controle("cmbUF"), Local As ComboBox = Controle("cmbLocal")
+        UF.SelectedValue = "RN"
+        Assert.Equal(0, Local.Items.Count)
+        UF.SelectedValue = "RJ"
+        Local.SelectedValue = 7043
+        Assert.Equal({"Centro", "Cidade Nova", "Copacabana", "Ipanema", "Tijuca"}, CType(Controle("cmbBairro"), ComboBox).Items.Cast(Of DataRowView).Select(Function(R) R("Nome")).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub OkDevolveOEnderecoEditadoECancelaFecha()
         Controle("txtLogradouro").Text = "Mau"
         Evento("tmrMontaEndereco_Tick")

@@ -220,6 +220,7 @@ Partial Public Class CEP
         Set(ByVal value As Integer)
             ' Refreshes the neighbourhood list for the new town. vBairroCodigo is left unchanged.
             vLocalCodigo = value
+            vLocal = Nome(DS.Tables("Localidades"), value)
             ' Monta a tabela de Bairros
             Call MontaBairro()
         End Set
@@ -236,9 +237,10 @@ Partial Public Class CEP
             Return vBairroCodigo
         End Get
         Set(ByVal value As Integer)
-            ' Only stored. It filters results on the next search, and only while CriterioBairro is
-            ' on.
+            ' Only stored with its name. It filters results on the next search, and only while
+            ' CriterioBairro is on.
             vBairroCodigo = value
+            vBairro = Nome(DS.Tables("Bairros"), value)
         End Set
     End Property
 
@@ -344,6 +346,12 @@ Partial Public Class CEP
         DS.Tables.Add("Bairros")
         DS.Tables.Add("Logradouros")
     End Sub
+
+    ''' <summary>The Nome of the list's row whose Codigo is the code; String.Empty when none is.</summary>
+    Private Function Nome(ByVal Lista As DataTable, ByVal Codigo As Integer) As String
+        Dim Linhas() As DataRow = Lista.Select("Codigo=" & Codigo.ToString())
+        Return If(Linhas.Length > 0, Linhas(0)("Nome").ToString(), String.Empty)
+    End Function
 
     Private Sub MontaUF()
         Cm.CommandText = "SELECT UFE_SG AS UF, UFE_NO AS Nome, " & vbNewLine

@@ -65,6 +65,15 @@ Friend Module DadosSqlite
         Using Cn As SqliteConnection = Abre(ConnectionString),
               Cm As New SqliteCommand(Traduz(Sql), Cn),
               Rd As SqliteDataReader = Cm.ExecuteReader()
+            For i As Integer = 0 To Rd.FieldCount - 1
+                If Tabela.Columns.Contains(Rd.GetName(i)) Then Continue For
+                ' The query's own column type, as Jet and SQL Server give it even when no row comes
+                ' back, read before the rows; a computed column with none (Object) is a String.
+                Dim Tipo As Type = Rd.GetFieldType(i)
+                If Tipo Is GetType(Long) Then Tipo = GetType(Integer)
+                If Tipo Is GetType(Object) Then Tipo = GetType(String)
+                Tabela.Columns.Add(Rd.GetName(i), Tipo)
+            Next
             While Rd.Read()
                 Dim Valores(Rd.FieldCount - 1) As Object
                 Rd.GetValues(Valores)
@@ -73,14 +82,6 @@ Friend Module DadosSqlite
                 Next
                 Linhas.Add(Valores)
             End While
-            For i As Integer = 0 To Rd.FieldCount - 1
-                If Tabela.Columns.Contains(Rd.GetName(i)) Then Continue For
-                Dim Tipo As Type = GetType(String)
-                For Each Linha As Object() In Linhas
-                    If Not IsDBNull(Linha(i)) Then Tipo = Linha(i).GetType() : Exit For
-                Next
-                Tabela.Columns.Add(Rd.GetName(i), Tipo)
-            Next
         End Using
         Tabela.BeginLoadData()
         For Each Linha As Object() In Linhas
