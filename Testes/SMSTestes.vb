@@ -68,4 +68,15 @@ Public Class SMSTestes
             Assert.Equal("+551181136200", S.Resultado)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub DefineSMSCEmHexadecimalComoPrimeiraChamada()
+        Using M As New Modem(True)
+            Dim S As New SMS(M.Porta)
+            S.DefineSMSC("+551181136200")
+            Assert.Equal("Ok", S.Resultado)
+            S.NumeroSMSC.ToString()
+            Assert.Equal("+551181136200", S.Resultado)
+        End Using
+    End Sub
 End Class

@@ -9,7 +9,7 @@ Public Class ServidorTelefonia
     Public Sub New()
         MyBase.New("ServidorTelefonia.exe", String.Format("--porta {0} --dados ""{1}"" --certificado ""{2}"" --credencial {3} --token {4}",
             PortaLivre(), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "operadoras.txt"), Certificado(), Credencial, Token))
-        Environment.SetEnvironmentVariable("http_proxy", "http://" & PrimeiraLinha.Substring(PrimeiraLinha.LastIndexOf(" "c) + 1))
+        WebRequest.DefaultWebProxy = New WebProxy("http://" & PrimeiraLinha.Substring(PrimeiraLinha.LastIndexOf(" "c) + 1))
     End Sub
 
     Private Shared Function PortaLivre() As Integer
@@ -69,5 +69,29 @@ Public Class TelefoneTestes
             Assert.Equal("Mensagem vazia ou corpo inválido.", T.EnviaSMSMobilePronto("21 98765-4321", "", ServidorTelefonia.Credencial, "u", ServidorTelefonia.Token))
             Assert.Equal("Mensagem maior que 142 posições.", T.EnviaSMSMobilePronto("21 98765-4321", New String("a"c, 143), ServidorTelefonia.Credencial, "u", ServidorTelefonia.Token))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub OperadoraLidaDuasVezesNaoSeRepete()
+        Using S As New ServidorTelefonia()
+            Dim T As New TelefoneNormaliza("21 96111-2222")
+            Assert.Equal("TIM ", T.Operadora)
+            Assert.Equal("TIM ", T.Operadora)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GatewayRecebeAMensagemComoEscrita()
+        Using S As New ServidorTelefonia()
+            Assert.Equal("Mensagem enviada com sucesso.", New TelefoneNormaliza().EnviaSMSMobilePronto("21 98765-4321", "Pão & leite, pedido #42: 2+2=4", ServidorTelefonia.Credencial, "u", ServidorTelefonia.Token))
+            Assert.Equal("5521987654321" & vbTab & "Pão & leite, pedido #42: 2+2=4", File.ReadAllText(S.Log).TrimEnd())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Area11TemNonoDigito()
+        Dim T As New TelefoneNormaliza("(11) 8765-4321")
+        Assert.True(T.ECelular)
+        Assert.Equal("98765", T.Prefixo)
     End Sub
 End Class

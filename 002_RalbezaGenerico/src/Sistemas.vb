@@ -149,6 +149,8 @@ Public Class SMS
       Return vRetorno
     End Get
     Set(ByVal value As String)
+      ' Opening the port detects the mode that the choice below needs.
+      If Not Porta.IsOpen Then AbrePorta()
       vRetorno = String.Empty
       vDebug = String.Empty
       vResultado = String.Empty

@@ -45,7 +45,7 @@ Public Class TelefoneNormaliza
     ' Relação de DDDs que tem Prefixos com 9 dígitos
     '
     ' 2014-11-02
-    ' 12,13,14,15,16,17,18,19,21,22
+    ' 11,12,13,14,15,16,17,18,19,21,22
     ' 24,27,28
     ' 91,92,93,94,95,96,97,98,99
     '
@@ -57,7 +57,7 @@ Public Class TelefoneNormaliza
     ' 41,42,43,44,45,46,47,48,49,51
     ' 53,54,55,61,62,63,64,65,66,67,68,69
     Public Sub New()
-        Nove.AddRange({12, 13, 14, 15, 16, 17, 18, 19})
+        Nove.AddRange({11, 12, 13, 14, 15, 16, 17, 18, 19})
         Nove.AddRange({21, 22, 24, 27, 28})
         If Date.Today > Date.Parse("2014-11-02 00:00:00") Then
             Nove.AddRange({91, 92, 93, 94, 95, 96, 97, 98, 99})
@@ -346,6 +346,7 @@ Public Class TelefoneNormaliza
         Dim responseStream As StreamReader
         Dim myResponse As String = String.Empty
 
+        vOperadora = String.Empty
         response = myRequest.GetResponse()
         If Not IsNothing(response) Then
             responseStream = New StreamReader(response.GetResponseStream())
@@ -377,7 +378,7 @@ Public Class TelefoneNormaliza
         url += "&AUX_USER=" & User
         url += "&MOBILE=" & vPais & vArea & vPrefixo & vSufixo
         url += "&SEND_PROJECT=N"
-        url += "&MESSAGE=" & Mensagem
+        url += "&MESSAGE=" & Uri.EscapeDataString(Mensagem)
         Dim myRequest As HttpWebRequest = WebRequest.Create(url)
         Dim response As WebResponse
         Dim responseStream As StreamReader
