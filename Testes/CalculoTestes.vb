@@ -40,6 +40,7 @@ Public Class ExtensoTestes
     <InlineData(2.5, "dois reais e cinqüenta centavos")>
     <InlineData(0.01, "um centavo")>
     <InlineData(1000000, "um milhão de reais")>
+    <InlineData(2.999, "três reais")>
     Public Sub DinheiroPorExtenso(Valor As Double, Esperado As String)
         Dim E As New Extenso()
         E.TipoDinheiro = True
@@ -79,6 +80,11 @@ Public Class FuncoesGeraisTestes
         Assert.False(F.ValidaPISPASEP("1234567890"))
         Assert.False(F.ValidaPISPASEP("00000000000"))
     End Sub
+
+    <Fact>
+    Public Sub ValidaPISPASEPComRestoUmTemDigitoZero()
+        Assert.True(F.ValidaPISPASEP("12045678000"))
+    End Sub
 End Class
 
 Public Class AlterCaseTestes
@@ -107,6 +113,15 @@ Public Class BasesTestes
         Assert.Equal("1111", B.DecimalParaBinario(15))
         B.ValorHexadecimal = "1F"
         Assert.Equal(31.0, B.ValorDecimal)
+    End Sub
+
+    <Fact>
+    Public Sub HexadecimalDe8000AFFFFEPositivo()
+        Dim B As New ConverteBasesNumericas()
+        B.ValorHexadecimal = "8000"
+        Assert.Equal(32768.0, B.ValorDecimal)
+        B.ValorHexadecimal = "FFFF"
+        Assert.Equal(65535.0, B.ValorDecimal)
     End Sub
 
     <Fact>

@@ -33,6 +33,18 @@ Public Class ImpressaoTestes
     End Sub
 
     <Fact>
+    Public Sub AdicaoInformaSeOTextoFoiCortado()
+        Dim E As New ImpressaoEtiqueta(2, 5, 1, 0, 0, 0, "LPT5:")
+        Assert.Equal(ImpressaoEtiqueta.Resultado.Adicionado, E.AdicionaEtiqueta("Ana" & vbNewLine & "Rua"))
+        Assert.Equal(ImpressaoEtiqueta.Resultado.Truncado, E.AdicionaEtiqueta("Ana" & vbNewLine & "Rua São João"))
+        Assert.Equal(ImpressaoEtiqueta.Resultado.Truncado, E.AdicionaEtiqueta({"a", "b", "c"}))
+        Assert.Equal(ImpressaoEtiqueta.Resultado.Adicionado, E.AdicionaLinha("12345"))
+        Assert.Equal(ImpressaoEtiqueta.Resultado.Truncado, E.AdicionaLinha("123456"))
+        E.Finaliza()
+        Impresso("LPT5:")
+    End Sub
+
+    <Fact>
     Public Sub EtiquetasComprimidasEPadrao()
         Dim C As New ImpressaoEtiqueta(1, 3, 0, 0, 0, 0, True, "LPT9:")
         C.AdicionaEtiqueta("a")

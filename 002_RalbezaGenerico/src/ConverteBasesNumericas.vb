@@ -49,8 +49,9 @@ Public Class ConverteBasesNumericas
         Set(ByVal Valor As String)
             vHex = Valor
             HexBin()
-            ' HexBin reads only vHex, so vDec can be set after it.
-            vDec = Val("&h" & vHex)
+            ' HexBin reads only vHex, so vDec can be set after it. The Long type character keeps
+            ' four digits from 8000 up positive.
+            vDec = Val("&h" & vHex & "&")
         End Set
     End Property
     ''' <summary>

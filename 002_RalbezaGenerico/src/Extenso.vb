@@ -110,6 +110,8 @@ Public Class Extenso
 #Region " Métodos públicos"
     Private Sub Converte()
         Dim Valor As Decimal = Math.Abs(CDec(vEntrada))
+        ' Money is rounded to centavos before it is split: 2.999 is três reais.
+        If vTipoDinheiro Then Valor = Decimal.Round(Valor, 2)
         Dim Inteiro As Long = CLng(Decimal.Truncate(Valor))
         Dim Centavos As Integer = CInt(Decimal.Round((Valor - Inteiro) * 100))
         If Not vTipoDinheiro Then

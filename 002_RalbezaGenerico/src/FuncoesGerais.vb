@@ -152,9 +152,9 @@ Public Class FuncoesGerais
         ' and "12345678900" passes.
         Dac = Int(CVerif Mod 11)
 
-        ' A remainder of 1 gives 10, which no single digit matches, so such numbers are always
-        ' rejected.
+        ' A remainder of 1 gives 10, whose check digit is 0.
         If Dac <> 0 Then Dac = 11 - Dac
+        If Dac = 10 Then Dac = 0
 
         If Dac <> Val(Mid(Fcamp, 11, 1)) Then Return False
 

@@ -326,6 +326,9 @@ Public Class ImpressaoEtiqueta
         Etiqueta = Conteudo.Split(vbNewLine)
         nE = 0
         nL = 0
+        ' Text in lines beyond vAltura is cut from the label.
+        Result = Resultado.Adicionado
+        If Etiqueta.Length > vAltura AndAlso String.Join("", Etiqueta, vAltura, Etiqueta.Length - vAltura).Trim() <> "" Then Result = Resultado.Truncado
 
         ' Each copy goes to the next label position, so copies spread across the carreiras of the
         ' row.
@@ -338,7 +341,7 @@ Public Class ImpressaoEtiqueta
                 Else
                     ' Removes the leftover LF. The first piece has none, hence the nL > 0 test.
                     If Etiqueta(nL).StartsWith(vbLf) And nL > 0 Then Etiqueta(nL) = Etiqueta(nL).Substring(1)
-                    AdicionaLinha(Etiqueta(nL))
+                    If AdicionaLinha(Etiqueta(nL)) = Resultado.Truncado Then Result = Resultado.Truncado
                 End If
             Next
         Next
@@ -354,13 +357,15 @@ Public Class ImpressaoEtiqueta
         Dim Result As ImpressaoEtiqueta.Resultado
         Dim nE, nL As Integer
 
+        ' Lines beyond vAltura are cut from the label.
+        Result = If(Conteudo.Length > vAltura, Resultado.Truncado, Resultado.Adicionado)
         For nE = 1 To Copias
             For nL = 0 To vAltura - 1
                 ' Same padding rule as the string overload, so Conteudo may have any length.
                 If nL > Conteudo.Length - 1 Then
                     AdicionaLinha("")
                 Else
-                    AdicionaLinha(Conteudo(nL))
+                    If AdicionaLinha(Conteudo(nL)) = Resultado.Truncado Then Result = Resultado.Truncado
                 End If
             Next
         Next
@@ -379,6 +384,7 @@ Public Class ImpressaoEtiqueta
         newConteudo = New Ralbeza.Generico.Texto
 
         Conteudo = newConteudo.Desacentua(Conteudo)
+        Result = If(Conteudo.Length > vLargura, Resultado.Truncado, Resultado.Adicionado)
 
         ' A row starts with the left margin, and each later label is preceded by the gap. The
         ' defaults give 0 + 50 + 10 + 50 + 10 + 50 = 170 characters per printed line.

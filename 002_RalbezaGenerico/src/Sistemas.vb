@@ -450,11 +450,12 @@ Public Class Texto
       Next I
       vSaida = String.Empty
       For I = 0 To vStr.Length - 1
-        vSaida += vSaiStr(I) + vSepSaida
+        ' Slots left Nothing add no separator either.
+        If vStr(I) <> Nothing Then vSaida += vSaiStr(I) + vSepSaida
       Next
-      ' Removes the separator added after the last item. With an empty separator nothing is
-      ' removed.
-      vSaida = vSaida.Substring(0, vSaida.Length - vSepSaida.Length)
+      ' Removes the separator added after the last item. With an empty separator or no item
+      ' nothing is removed.
+      If vSaida <> String.Empty Then vSaida = vSaida.Substring(0, vSaida.Length - vSepSaida.Length)
     End Sub
   End Class
 End Class
