@@ -57,6 +57,7 @@ Public Class TelefoneTestes
         Using S As New ServidorTelefonia()
             Dim T As New TelefoneNormaliza("21 96111-2222")
             Assert.Equal("TIM ", T.Operadora)
+            Assert.Equal("TIM ", T.Operadora)
             T.Bruto = "(21) 97000-1111"
             Assert.Equal("Vivo ", T.Operadora)
             T.Bruto = "21 96123-4567"
@@ -68,15 +69,6 @@ Public Class TelefoneTestes
             Assert.Equal("Credencial inválida.", T.EnviaSMSMobilePronto("21 98765-4321", "Bom dia"))
             Assert.Equal("Mensagem vazia ou corpo inválido.", T.EnviaSMSMobilePronto("21 98765-4321", "", ServidorTelefonia.Credencial, "u", ServidorTelefonia.Token))
             Assert.Equal("Mensagem maior que 142 posições.", T.EnviaSMSMobilePronto("21 98765-4321", New String("a"c, 143), ServidorTelefonia.Credencial, "u", ServidorTelefonia.Token))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub OperadoraLidaDuasVezesNaoSeRepete()
-        Using S As New ServidorTelefonia()
-            Dim T As New TelefoneNormaliza("21 96111-2222")
-            Assert.Equal("TIM ", T.Operadora)
-            Assert.Equal("TIM ", T.Operadora)
         End Using
     End Sub
 

@@ -61,7 +61,7 @@ Friend Module DadosSqlite
 
     ''' <summary>Fills the table as DataAdapter.Fill does; integers come back as Int32, as Jet's Long.</summary>
     Public Function Preenche(ByVal ConnectionString As String, ByVal Sql As String, ByVal Tabela As DataTable) As Integer
-        Dim Linhas As New List(Of Object())
+        Dim Linhas As Integer = 0
         Using Cn As SqliteConnection = Abre(ConnectionString),
               Cm As New SqliteCommand(Traduz(Sql), Cn),
               Rd As SqliteDataReader = Cm.ExecuteReader()
@@ -74,20 +74,18 @@ Friend Module DadosSqlite
                 If Tipo Is GetType(Object) Then Tipo = GetType(String)
                 Tabela.Columns.Add(Rd.GetName(i), Tipo)
             Next
+            Tabela.BeginLoadData()
             While Rd.Read()
                 Dim Valores(Rd.FieldCount - 1) As Object
                 Rd.GetValues(Valores)
                 For i As Integer = 0 To Valores.Length - 1
                     If TypeOf Valores(i) Is Long Then Valores(i) = CInt(Valores(i))
                 Next
-                Linhas.Add(Valores)
+                Tabela.LoadDataRow(Valores, True)
+                Linhas += 1
             End While
+            Tabela.EndLoadData()
         End Using
-        Tabela.BeginLoadData()
-        For Each Linha As Object() In Linhas
-            Tabela.LoadDataRow(Linha, True)
-        Next
-        Tabela.EndLoadData()
-        Return Linhas.Count
+        Return Linhas
     End Function
 End Module
