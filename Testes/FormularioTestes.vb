@@ -39,6 +39,8 @@ Public Class FormularioTestes
         Dim UF As ComboBox = Controle("cmbUF"), Local As ComboBox = Controle("cmbLocal")
         UF.SelectedValue = "RN"
         Assert.Equal(0, Local.Items.Count)
+        Evento("frmCEP2_Activated")
+        Assert.Equal("RN", UF.SelectedValue)
         UF.SelectedValue = "RJ"
         Local.SelectedValue = 7043
         Assert.Equal({"Centro", "Cidade Nova", "Copacabana", "Ipanema", "Tijuca"}, CType(Controle("cmbBairro"), ComboBox).Items.Cast(Of DataRowView).Select(Function(R) R("Nome")).ToArray())

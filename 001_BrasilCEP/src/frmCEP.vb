@@ -28,9 +28,9 @@ Public Class frmCEP
     End Sub
 
     Private Sub frmCEP2_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
-        If cmbUF.Items.Count > 0 Then
-            ' Activated fires every time the form regains focus, so the state is reset to index 18
-            ' each time. The state list must have at least 19 entries.
+        If cmbUF.Items.Count > 0 And Not JaNasceu Then
+            ' Activated fires every time the form regains focus, so only the first one selects the
+            ' state at index 18 (RJ). The state list must have at least 19 entries.
             cmbUF.SelectedIndex = 18
             JaNasceu = True
             txtLogradouro.Focus()
@@ -161,7 +161,7 @@ Public Class frmCEP
             Me.Cursor = Cursors.Default
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            MessageBox.Show(ex.InnerException.Message & vbNewLine & vbNewLine & ex.InnerException.ToString(), "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
+            MessageBox.Show(If(ex.InnerException, ex).Message & vbNewLine & vbNewLine & If(ex.InnerException, ex).ToString(), "Erro!", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
         End Try
     End Sub
 
