@@ -1,7 +1,7 @@
 ''' <summary>Each port plays the printer as a file of its name in the working directory (stubs/Impressora).</summary>
 Public Class ImpressaoTestes
     Private Function Impresso(ByVal Porta As String) As String
-        Dim Texto As String = File.ReadAllText(Porta)
+        Dim Texto As String = File.ReadAllText(Porta, Text.Encoding.GetEncoding(850))
         File.Delete(Porta)
         Return Texto
     End Function
@@ -13,11 +13,12 @@ Public Class ImpressaoTestes
         P.Imprime(P.NegritoOn & "Nome")
         P.ImprimeMaisLF(P.NegritoOff)
         P.ImprimeNaColuna(6, "abc")
-        P.ImprimeNaColunaMaisLF(4, "x")
+        P.ImprimeNaColunaMaisLF(4, "xy")
         P.ImprimeMaisLF(P.Comprimido & "fim")
+        P.ImprimeMaisLF("Ação")
         P.Fim()
         P.Imprime("descartado")
-        Assert.Equal(ChrW(27) & "ENome" & ChrW(27) & "F" & vbLf & "   abc   x" & vbLf & ChrW(15) & "fim" & vbLf, Impresso("LPT7:"))
+        Assert.Equal(ChrW(27) & "ENome" & ChrW(27) & "F" & vbLf & "     abc   xy" & vbLf & ChrW(15) & "fim" & vbLf & "Ação" & vbLf, Impresso("LPT7:"))
         Assert.Throws(Of Exception)(Function() P.Inicio("COM1"))
     End Sub
 
@@ -29,7 +30,7 @@ Public Class ImpressaoTestes
         E.AdicionaEtiqueta({"Bia"})
         E.Finaliza(1)
         Dim Vazia As String = Space(12) & vbLf & Space(12) & vbLf & vbLf
-        Assert.Equal(" Ana   Bia  " & vbLf & " Rua S      " & vbLf & vbLf & " Bia  " & vbLf & "      " & vbLf & vbLf & Vazia & Vazia, Impresso("LPT8:"))
+        Assert.Equal(" Ana   Bia  " & vbLf & " Rua S      " & vbLf & vbLf & " Bia  " & vbLf & "      " & vbLf & vbLf & Vazia, Impresso("LPT8:"))
     End Sub
 
     <Fact>

@@ -449,11 +449,11 @@ Public Class ImpressaoEtiqueta
             ImprimeCarreira()
         End If
 
-        ' The row was just flushed, so Salto × Carreiras blank labels complete exactly Salto rows,
-        ' each printed as it fills. Each blank is repeated Copias times: Salto 1, Carreiras 3 and
-        ' Copias 2 add 6 blanks, which is two rows.
-        For Etiqueta = 1 To (Salto * Carreiras)
-            AdicionaEtiqueta("")
+        ' The row was just flushed, so Salto × Carreiras blank labels of Altura lines complete
+        ' exactly Salto rows, each printed as it fills. They are added line by line, so Copias
+        ' does not repeat them.
+        For Etiqueta = 1 To (Salto * Carreiras * vAltura)
+            AdicionaLinha("")
         Next
     End Sub
     ''' <summary>

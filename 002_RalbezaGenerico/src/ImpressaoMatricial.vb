@@ -112,7 +112,9 @@ Public Class ImpressaoMatricial
             ' With ownsHandle False, closing the stream leaves the handle open, so Fim releases it
             ' with CloseHandle.
             outFile = New System.IO.FileStream(hPortP, FileAccess.Write, False)
-            fileWriter = New System.IO.StreamWriter(outFile)
+            ' Code page 850 sends each accented letter as the one byte the printer's character
+            ' table expects.
+            fileWriter = New System.IO.StreamWriter(outFile, System.Text.Encoding.GetEncoding(850))
             lOk = True
         Else
             lOk = False
@@ -128,11 +130,14 @@ Public Class ImpressaoMatricial
         ' Without a successful Inicio, or on a second call, Fim does nothing.
         If lOk = True Then
             ' Closing the writer flushes and closes the stream. The handle is closed last because
-            ' the stream does not own it.
-            fileWriter.Close()
-            outFile.Close()
-            CloseHandle(hPort)
-            lOk = False
+            ' the stream does not own it, even when the flush fails.
+            Try
+                fileWriter.Close()
+                outFile.Close()
+            Finally
+                CloseHandle(hPort)
+                lOk = False
+            End Try
         End If
     End Sub
     ''' <summary>
@@ -164,9 +169,9 @@ Public Class ImpressaoMatricial
     ''' <param name="nColuna">Integer indicando a coluna onde iniciará a impressão</param>
     ''' <param name="sLinha">String</param>
     Public Sub ImprimeNaColuna(ByVal nColuna As Integer, ByVal sLinha As String)
-        ' PadLeft sets the total width, so the text ends at column nColuna: column 10 with "abc"
-        ' gives seven spaces, then "abc". Text longer than nColuna is neither padded nor cut.
-        sLinha = sLinha.PadLeft(nColuna, " "c)
+        ' Columns count from 1, so the text gets nColuna - 1 spaces before it: column 10 with "abc"
+        ' gives nine spaces, then "abc".
+        sLinha = sLinha.PadLeft(sLinha.Length + nColuna - 1, " "c)
         Me.Imprime(sLinha)
     End Sub
     ''' <summary>
@@ -175,7 +180,7 @@ Public Class ImpressaoMatricial
     ''' <param name="nColuna">Integer indicando a coluna onde iniciará a impressão</param>
     ''' <param name="sLinha">String</param>
     Public Sub ImprimeNaColunaMaisLF(ByVal nColuna As Integer, ByVal sLinha As String)
-        sLinha = sLinha.PadLeft(nColuna, " "c)
+        sLinha = sLinha.PadLeft(sLinha.Length + nColuna - 1, " "c)
         Me.ImprimeMaisLF(sLinha)
     End Sub
 End Class
