@@ -24,8 +24,8 @@ End Class
 Public Class Modem
     Inherits ProgramaStandIn
 
-    Public Sub New(ByVal Ucs2 As Boolean)
-        MyBase.New("ModemGSM.exe", If(Ucs2, "--ucs2", ""))
+    Public Sub New(ByVal Ucs2 As Boolean, Optional ByVal Argumentos As String = "")
+        MyBase.New("ModemGSM.exe", If(Ucs2, "--ucs2 ", "") & Argumentos)
     End Sub
 
     Public ReadOnly Property Porta As String
@@ -42,7 +42,7 @@ Public Class SMSTestes
             Dim S As New SMS(M.Porta)
             Dim Troca As String = S.Envia("(21) 98765-4321", "Bom dia, teste")
             Assert.Equal("Ok", S.Resultado)
-            Assert.Contains("AT+CMSS=0", Troca)
+            Assert.Contains("AT+CMSS=1", Troca)
             Assert.Equal("+5521987654321" & vbTab & "+552191105300" & vbTab & "Bom dia, teste", File.ReadAllText(M.Log).TrimEnd())
             Dim Vivo As String = S.ListaSMSC(0).Codigo
             Assert.Contains("AT+CSCA=""" & Vivo & """,145", S.DefineSMSC(Vivo))
@@ -66,6 +66,15 @@ Public Class SMSTestes
             S.DefineSMSC("+551181136200")
             S.NumeroSMSC.ToString()
             Assert.Equal("+551181136200", S.Resultado)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnviaComModemSemSMSC()
+        Using M As New Modem(False, "--smsc """"")
+            Dim S As New SMS(M.Porta)
+            S.Envia("(21) 98765-4321", "Oi")
+            Assert.Equal("Ok", S.Resultado)
         End Using
     End Sub
 

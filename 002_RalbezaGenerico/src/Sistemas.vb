@@ -126,7 +126,8 @@ Public Class SMS
       scs = NumeroSMSC
       ' The SMSC number the modem reports decides the mode. A leading "+" means plain text. A
       ' leading "0" means each character comes back as hex digits, so a hex "+" starts with "00".
-      Select Case vResultado.Substring(0, 1)
+      ' With no number reported the mode stays as it was.
+      Select Case Left(vResultado, 1)
         Case "+"
           vTipoComm = TipoComunicacao.Direta
         Case "0"
@@ -171,6 +172,8 @@ Public Class SMS
   Public Function Envia() As String
     Dim inicio As DateTime = DateTime.Now
     Dim cd As String = "1" ' Indice para controle de envio
+    ' Opening the port reads the SMSC, which clears the logs, so it is done before they start.
+    If Not Porta.IsOpen Then AbrePorta()
     vRetorno = String.Empty
     vDebug = String.Empty
     vResultado = String.Empty
@@ -190,8 +193,10 @@ Public Class SMS
         MontaEnvio("AT+CMGW=" + Chr(34) + Tx.ASCIItoHex(vTelefone) + Chr(34) + vbCrLf)
         cd = MontaEnvio(Tx.ASCIItoHex(vMensagem) + Chr(&H1A))
     End Select
-    ' The message is first written to storage with AT+CMGW and only sent from there by AT+CMSS.
-    MontaEnvio("AT+CMSS=0" + vbCrLf) ' Envia final
+    ' The message is first written to storage with AT+CMGW and only sent from there by AT+CMSS,
+    ' from the slot that the modem reports as "+CMGW: <index>".
+    If cd.Contains("+CMGW: ") Then cd = Val(cd.Substring(cd.IndexOf("+CMGW: ") + 7)) Else cd = "1"
+    MontaEnvio("AT+CMSS=" + cd + vbCrLf) ' Envia final
     ' The time includes opening the port and every wait in MontaEnvio.
     tDecorrido = DateTime.Now() - inicio
     Return vRetorno

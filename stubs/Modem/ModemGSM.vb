@@ -1,8 +1,9 @@
 ' Stand-in (not the real thing) for a GSM modem on a serial port, the device that SMS talks to.
 ' It opens a pseudo-terminal, prints the path of its serial side (give it to SMS.PortaSerial) and
 ' answers the AT commands SMS sends as a modem does: AT, AT+CMGD=1,4, AT+CMGF=1, AT+CSCA? and
-' AT+CSCA="<number>",145, AT+CMGW="<phone>" with the text up to Ctrl-Z, AT+CMSS=<index>. A sent
-' message goes, as one line "phone<TAB>SMSC<TAB>text", to the log file; nothing is sent anywhere.
+' AT+CSCA="<number>",145, AT+CMGW="<phone>" with the text up to Ctrl-Z (stored from slot 1 on),
+' AT+CMSS=<index>. A sent message goes, as one line "phone<TAB>SMSC<TAB>text", to the log file;
+' nothing is sent anywhere.
 ' Usage: mono ModemGSM.exe [--ucs2] [--log <file>] [--smsc <number>]
 ' --ucs2 makes numbers and texts travel as 4 hex digits per character, as a modem in UCS2 does.
 Module ModemGSM
@@ -67,7 +68,7 @@ Module ModemGSM
                     If Telefone Is Nothing Then
                         Responde(vbCrLf & "ERROR" & vbCrLf)
                     Else
-                        Dim Indice As Integer = 0
+                        Dim Indice As Integer = 1
                         While Memoria.ContainsKey(Indice) : Indice += 1 : End While
                         Memoria(Indice) = {Telefone, Decodifica(Entrada.ToString())}
                         Responde(vbCrLf & "+CMGW: " & Indice & vbCrLf & vbCrLf & "OK" & vbCrLf)
