@@ -99,6 +99,9 @@ Public Class AlterCaseTestes
         Assert.Equal("Pedro II", A.Convertido("pedro ii"))
         Assert.Equal("Niterói RJ", A.Convertido("NITERÓI rj"))
         Assert.Equal("Rio-De-Janeiro", A.Convertido("rio-de-janeiro"))
+        Dim B As New AlterCase("MARIA DE SOUZA")
+        Assert.Equal("Maria de Souza", B.Convertido)
+        Assert.Equal(3, B.QuantidadePalavras)
     End Sub
 End Class
 

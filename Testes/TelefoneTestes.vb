@@ -4,7 +4,7 @@
 ''' </summary>
 Public Class ServidorTelefonia
     Inherits ProgramaStandIn
-    Public Const Credencial As String = "CREDENCIAL-TESTE", Token As String = "TOKEN-TESTE"
+    Public Const Credencial As String = "CREDENCIAL#TESTE", Token As String = "TOKEN-TESTE"
 
     Public Sub New()
         MyBase.New("ServidorTelefonia.exe", String.Format("--porta {0} --dados ""{1}"" --certificado ""{2}"" --credencial {3} --token {4}",
@@ -45,10 +45,14 @@ Public Class TelefoneTestes
         Assert.Equal("21 98765-4321", T.Formatado(TelefoneNormaliza.FormatoNumero.AreaEntreEspacosSemPais))
         Assert.False(T.ECelular("21 2555-1234"))
         Assert.Equal("2555", T.Prefixo)
+        Assert.False(T.ECelular("(21) 5123-4567"))
+        Assert.Equal("5123", T.Prefixo)
         T.Bruto = "3333-4444"
         Assert.Equal("55 (21) 3333-4444", T.Formatado)
         T.Bruto = "+1 212 555 1234"
         Assert.Equal("1 (212) 555-1234", T.Formatado)
+        T.Bruto = "2133334444"
+        Assert.Equal("55 (21) 3333-4444", T.Formatado)
         Assert.Equal("5511", New TelefoneNormaliza(55, 11) With {.Bruto = "91234-5678"}.SomenteNumeros.Substring(0, 4))
     End Sub
 

@@ -14,10 +14,10 @@ Public Class AlterCase
     ''' </summary>
     ''' <param name="TextoEntrada">Nome a ser ajustado a máscara</param>
     Public Sub New(ByVal TextoEntrada As String)
-        ' Only stores the text. Convertido and the word arrays stay Nothing until Original is set
-        ' or an indexed property is read.
+        ' Converts at once, so Convertido, PrimeiroNome and the word arrays are ready to read.
         Me.New()
         vEntrada = TextoEntrada
+        Converte()
     End Sub
     ''' <summary>
     ''' Define um nome que será convertido com as regras de maiúsculas/minúsculas 

@@ -202,6 +202,8 @@ Public Class TelefoneNormaliza
 
     Private Sub Formata()
         Dim Pr As String = String.Empty
+        ' The country found in this number applies to it alone; the instance keeps its setting.
+        Dim vfPais As FormatoPais = Me.vfPais
         vOperadora = String.Empty
         For I = 0 To vBruto.Length - 1
             If Asc(vBruto.Substring(I, 1)) > 47 And Asc(vBruto.Substring(I, 1)) < 58 Then
@@ -299,7 +301,7 @@ Public Class TelefoneNormaliza
                 vPrefixo = ""
                 vSufixo = ""
         End Select
-        If vPrefixo.Length = 4 And (vPrefixo.Substring(0) > "5" And Not vPrefixo.Substring(0, 2) = "78") Then
+        If vPrefixo.Length = 4 And (vPrefixo.Substring(0, 1) > "5" And Not vPrefixo.Substring(0, 2) = "78") Then
             If Nove.IndexOf(CInt(Val(vArea))) > -1 Then
                 vPrefixo = "9" & vPrefixo
             End If
@@ -372,10 +374,10 @@ Public Class TelefoneNormaliza
 
         vBruto = Numero
         Formata()
-        url += "?CREDENCIAL=" & Credencial
-        url += "&TOKEN=" & Token
-        url += "&PRINCIPAL_USER=" & User
-        url += "&AUX_USER=" & User
+        url += "?CREDENCIAL=" & Uri.EscapeDataString(Credencial)
+        url += "&TOKEN=" & Uri.EscapeDataString(Token)
+        url += "&PRINCIPAL_USER=" & Uri.EscapeDataString(User)
+        url += "&AUX_USER=" & Uri.EscapeDataString(User)
         url += "&MOBILE=" & vPais & vArea & vPrefixo & vSufixo
         url += "&SEND_PROJECT=N"
         url += "&MESSAGE=" & Uri.EscapeDataString(Mensagem)
