@@ -44,6 +44,9 @@ Public Class FormularioTestes
         UF.SelectedValue = "RJ"
         Local.SelectedValue = 7043
         Assert.Equal({"Centro", "Cidade Nova", "Copacabana", "Ipanema", "Tijuca"}, CType(Controle("cmbBairro"), ComboBox).Items.Cast(Of DataRowView).Select(Function(R) R("Nome")).ToArray())
+        CType(Controle("cmbBairro"), ComboBox).SelectedValue = 12205
+        GetType(BrasilCEP.frmCEP).GetMethod("Grade_RowEnter", Privado).Invoke(F, {F, New DataGridViewCellEventArgs(0, 0)})
+        Assert.Equal("Rua Barata Ribeiro, ", Controle("txtEndereco").Text)
     End Sub
 
     <Fact>
