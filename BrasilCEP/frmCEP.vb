@@ -11,7 +11,7 @@ Public Class frmCEP
     ''' </summary>
     Dim tbLog As DataTable = New DataTable
 
-    Private Sub frmCEP2_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmCEP_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' A missing registry value gives an empty string. "(Internet)" marks online lookups.
         Obj.BancoDeDados = My.Computer.Registry.CurrentUser.GetValue("BDCEP", "")
         ChecaArquivoAusente()
@@ -27,7 +27,7 @@ Public Class frmCEP
         txtEndAnterior.Text = Endereco.Endereco & vbNewLine & Endereco.BairroInicio & vbNewLine
     End Sub
 
-    Private Sub frmCEP2_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
+    Private Sub frmCEP_Activated(sender As Object, e As EventArgs) Handles MyBase.Activated
         If cmbUF.Items.Count > 0 And Not JaNasceu Then
             ' Activated fires every time the form regains focus, so only the first one selects the
             ' state at index 18 (RJ). The state list must have at least 19 entries.

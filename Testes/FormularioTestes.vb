@@ -34,12 +34,12 @@ Public Class FormularioTestes
 
     <Fact>
     Public Sub CidadeListaOsBairrosDepoisDeUmEstadoSemCidades()
-        Evento("frmCEP2_Load")
-        Evento("frmCEP2_Activated")
+        Evento("frmCEP_Load")
+        Evento("frmCEP_Activated")
         Dim UF As ComboBox = Controle("cmbUF"), Local As ComboBox = Controle("cmbLocal")
         UF.SelectedValue = "RN"
         Assert.Equal(0, Local.Items.Count)
-        Evento("frmCEP2_Activated")
+        Evento("frmCEP_Activated")
         Assert.Equal("RN", UF.SelectedValue)
         UF.SelectedValue = "RJ"
         Local.SelectedValue = 7043
