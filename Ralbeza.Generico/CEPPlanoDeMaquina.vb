@@ -31,7 +31,7 @@ Partial Public Class CEP
                     If vModoOperacao = PlanoMaquina.ModoOperacao.Reduzido Then
                         Call MontaTabelaDirecoes()
                     Else
-                        Call MontaTabelaDirecoes2()
+                        Call MontaTabelaDirecoesDetalhado()
                     End If
                 End If
             End Set
@@ -58,7 +58,7 @@ Partial Public Class CEP
                         Call LocalizaFaixa()
                         Call LocalizaNome(vPMaquinaCodigo)
                     Else
-                        Call LocalizaFaixa2()
+                        Call LocalizaFaixaDetalhado()
                     End If
                     Validou = True
                 End If
@@ -179,7 +179,7 @@ Partial Public Class CEP
             DSDirecoes.Tables.Add(Faixas)
         End Sub
 
-        Private Sub MontaTabelaDirecoes2()
+        Private Sub MontaTabelaDirecoesDetalhado()
             Dim MyCn As New Data.SqlClient.SqlConnection("Server=srv07.cep-server.example,1533;Database=CEP;UID=CEP;PWD=YOUR_PASSWORD")
             ' Codigo is the sum of both Ids: B.Id 10 and A.Id 3 give 13.
             Dim MyCm As New Data.SqlClient.SqlCommand("SELECT A.Id, A.DR, Inicio, Fim, Etiqueta, Centralizador, (B.Id + A.Id) AS Codigo FROM PLDirecoesBribetro A INNER JOIN PLCentralizadoresBribetro B ON A.Centralizador = B.Nome ", MyCn)
@@ -223,7 +223,7 @@ Partial Public Class CEP
 
         End Sub
 
-        Private Sub LocalizaFaixa2()
+        Private Sub LocalizaFaixaDetalhado()
             Dim CEP As String
             Dim Pesquisa As DataView
 
@@ -327,7 +327,7 @@ Partial Public Class CEP
             If ModoOperacao = PlanoMaquina.ModoOperacao.Reduzido Then
                 Call MontaTabelaDirecoes()
             Else
-                Call MontaTabelaDirecoes2()
+                Call MontaTabelaDirecoesDetalhado()
             End If
         End Sub
 
