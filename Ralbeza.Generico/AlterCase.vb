@@ -137,7 +137,7 @@ Public Class AlterCase
         Dim I As Integer = 0        ' Índice para varrer as palavras.
         Dim PreSaida As String = String.Empty       ' String dinâmica para montagem palavra a palavra.
         Dim Trabalho As String = String.Empty       ' String usada para análise de palavras individualmente.
-        Dim Boca As Char        ' Usada para montar a inicial maiúscula.
+        Dim Inicial As Char        ' Usada para montar a inicial maiúscula.
 
         ' vEntrada must not be Nothing, because the Split above throws NullReferenceException on
         ' it.
@@ -205,11 +205,11 @@ Public Class AlterCase
                             End If
 
                             If Not IsP Then
-                                Boca = CChar(Trabalho.Substring(0, 1).ToUpper)
+                                Inicial = CChar(Trabalho.Substring(0, 1).ToUpper)
                                 If Trabalho.Length > 1 Then
-                                    Trabalho = Boca & Trabalho.Substring(1)
+                                    Trabalho = Inicial & Trabalho.Substring(1)
                                 Else
-                                    Trabalho = Boca
+                                    Trabalho = Inicial
                                 End If
                             End If
                         End If

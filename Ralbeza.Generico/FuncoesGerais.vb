@@ -123,9 +123,9 @@ Public Class FuncoesGerais
     ''' <summary>
     ''' Valida um número como sendo um PIS ou PASEP válido para o Banco do Brasil
     ''' </summary>
-    ''' <param name="Fcamp">String com o PIS/PASEP</param>
+    ''' <param name="PISPASEP">String com o PIS/PASEP</param>
     ''' <returns>True se for válido</returns>
-    Public Function ValidaPISPASEP(ByVal Fcamp As String) As Boolean
+    Public Function ValidaPISPASEP(ByVal PISPASEP As String) As Boolean
         Dim CVerif As Integer
         Dim Pesos As String
         Dim Dac As Integer
@@ -133,19 +133,19 @@ Public Class FuncoesGerais
 
         ' Val returns 0 both for all-zero numbers and for text not starting with a digit, so both
         ' are rejected before the length check.
-        If Val(Fcamp) = 0 Then Return False
+        If Val(PISPASEP) = 0 Then Return False
 
         '-----------------------
         ' CALCULO DO DAC PIS/PASEP
         '-----------------------
-        If Len(Fcamp) <> 11 Then Return False
+        If Len(PISPASEP) <> 11 Then Return False
 
         ' Each weight multiplies the digit in the same position among the first ten.
         Pesos = "3298765432"
 
         CVerif = 0
         For nCount = 1 To 10
-            CVerif = CVerif + Val(Mid(Fcamp, nCount, 1)) * Val(Mid(Pesos, nCount, 1))
+            CVerif = CVerif + Val(Mid(PISPASEP, nCount, 1)) * Val(Mid(Pesos, nCount, 1))
         Next nCount
 
         ' Example: "1234567890" weighted gives 231, and 231 Mod 11 = 0, so the check digit is 0
@@ -156,7 +156,7 @@ Public Class FuncoesGerais
         If Dac <> 0 Then Dac = 11 - Dac
         If Dac = 10 Then Dac = 0
 
-        If Dac <> Val(Mid(Fcamp, 11, 1)) Then Return False
+        If Dac <> Val(Mid(PISPASEP, 11, 1)) Then Return False
 
         Return True
     End Function

@@ -29,11 +29,9 @@ Public Class SMS
   Structure SMSC
     Dim Nome As String
     Dim Codigo As String
-    Private _p1 As String
-    Private _p2 As String
-    Public Sub New(ByVal P1 As String, ByVal P2 As String)
-      Nome = P1
-      Codigo = P2
+    Public Sub New(ByVal Nome As String, ByVal Codigo As String)
+      Me.Nome = Nome
+      Me.Codigo = Codigo
     End Sub
     Public Overrides Function ToString() As String
       Return Nome + " " + Codigo

@@ -8,10 +8,10 @@ Public Class TelefoneNormaliza
     Private Structure aOperadora
         Public Codigo As Integer
         Public Nome As String
-        Public Sub New(p1 As Integer, p2 As String)
+        Public Sub New(Codigo As Integer, Nome As String)
             Me.New()
-            Codigo = p1
-            Nome = p2
+            Me.Codigo = Codigo
+            Me.Nome = Nome
         End Sub
     End Structure
     Public Enum FormatoPais
