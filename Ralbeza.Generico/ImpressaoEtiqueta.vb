@@ -379,11 +379,8 @@ Public Class ImpressaoEtiqueta
     ''' <returns>Resultado da adição</returns>
     Public Function AdicionaLinha(ByVal Conteudo As String) As ImpressaoEtiqueta.Resultado
         Dim Result As ImpressaoEtiqueta.Resultado
-        Dim newConteudo As Texto
 
-        newConteudo = New Ralbeza.Generico.Texto
-
-        Conteudo = newConteudo.Desacentua(Conteudo)
+        Conteudo = New Texto().Desacentua(Conteudo)
         Result = If(Conteudo.Length > vLargura, Resultado.Truncado, Resultado.Adicionado)
 
         ' A row starts with the left margin, and each later label is preceded by the gap. The
