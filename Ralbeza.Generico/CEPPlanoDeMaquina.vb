@@ -48,10 +48,8 @@ Partial Public Class CEP
                 ' result.
                 value = FuncGerais.SomenteNumeros(value)
                 If value.Length = 8 Then
-                    value = value.Insert(5, "-")
-                    ' Both steps end in the same form: "20040020" becomes "20040-020", the format
-                    ' the range strings use.
-                    vCEP = value.Substring(0, 5) & "-" & value.Substring(6, 3)
+                    ' "20040020" becomes "20040-020", the format the range strings use.
+                    vCEP = value.Insert(5, "-")
                     If vModoOperacao = PlanoMaquina.ModoOperacao.Reduzido Then
                         ' The name lookup needs the code that LocalizaFaixa has just set, so these
                         ' two calls must stay in this order.
@@ -193,13 +191,11 @@ Partial Public Class CEP
         End Sub
 
         Private Sub LocalizaFaixa()
-            Dim CEP As String
             Dim Pesquisa As DataView
 
             If vCEP.Length = 9 Then
-                CEP = vCEP
                 ' Matches every range that contains the CEP. Exactly one row is expected.
-                Pesquisa = New DataView(DSDirecoes.Tables.Item("Faixas"), "Inicio <= '" & CEP & "' AND Fim >= '" & CEP & "'", "Controle", DataViewRowState.CurrentRows)
+                Pesquisa = New DataView(DSDirecoes.Tables.Item("Faixas"), "Inicio <= '" & vCEP & "' AND Fim >= '" & vCEP & "'", "Controle", DataViewRowState.CurrentRows)
                 Select Case Pesquisa.Count
                     Case 0
                         ' Não foi localizada uma faixa (não encontrado Código): 
@@ -214,7 +210,7 @@ Partial Public Class CEP
                         vPMaquinaCentralizador = vPMaquinaNome
                     Case Else
                         ' O banco de dados está inconsistente: 
-                        Throw New Exception("O banco de dados está inconsistente.  Favor informar ao autor deste programa o CEP que causou este problema: " & CEP)
+                        Throw New Exception("O banco de dados está inconsistente.  Favor informar ao autor deste programa o CEP que causou este problema: " & vCEP)
 
                 End Select
             Else    ' Não é um CEP válido
@@ -224,12 +220,10 @@ Partial Public Class CEP
         End Sub
 
         Private Sub LocalizaFaixaDetalhado()
-            Dim CEP As String
             Dim Pesquisa As DataView
 
             If vCEP.Length = 9 Then
-                CEP = vCEP
-                Pesquisa = New DataView(DSDirecoes.Tables.Item("CEPDirecoes"), "Inicio <= '" & CEP & "' AND Fim >= '" & CEP & "'", "Codigo", DataViewRowState.CurrentRows)
+                Pesquisa = New DataView(DSDirecoes.Tables.Item("CEPDirecoes"), "Inicio <= '" & vCEP & "' AND Fim >= '" & vCEP & "'", "Codigo", DataViewRowState.CurrentRows)
                 Select Case Pesquisa.Count
                     Case 0
                         ' Não foi localizada uma faixa (não encontrado Código): 
@@ -250,7 +244,7 @@ Partial Public Class CEP
                         vPMaquinaCentralizador = Pesquisa.Item(0)("Centralizador")
                     Case Else
                         ' O banco de dados está inconsistente: 
-                        Throw New Exception("O banco de dados está inconsistente.  Favor informar ao autor deste programa o CEP que causou este problema: " & CEP)
+                        Throw New Exception("O banco de dados está inconsistente.  Favor informar ao autor deste programa o CEP que causou este problema: " & vCEP)
 
                 End Select
             Else    ' Não é um CEP válido
@@ -320,7 +314,6 @@ Partial Public Class CEP
         End Function
 
         Public Sub New(Optional ByVal ModoOperacao As PlanoMaquina.ModoOperacao = PlanoMaquina.ModoOperacao.Reduzido)
-            vModoOperacao = PlanoMaquina.ModoOperacao.Reduzido
             vModoOperacao = ModoOperacao
             ' In Detalhado mode the remote query runs inside the constructor, and a failure throws
             ' from it.

@@ -12,11 +12,9 @@ Public Class FuncoesGerais
     ''' <returns>String</returns>
     ''' <param name="Parametro">String</param>
     Public Function NotNull(ByVal Parametro As String) As String
-        Dim Texto As String
         ' If returns "" only when Parametro is Nothing. An empty or blank string passes through
         ' unchanged.
-        Texto = If(Parametro, "")
-        Return Texto
+        Return If(Parametro, "")
     End Function
     ''' <summary>
     ''' Converte um texto em double, independente de ser padrão inglês ou brasileiro.
