@@ -156,9 +156,9 @@ Public Class SMS
       Select Case vTipoComm
         Case TipoComunicacao.Direta
           ' 145 marks the number as international format, matching the leading "+".
-          MontaEnvio("AT+CSCA=" + Chr(34) + value + Chr(34) + ",145" + vbCrLf)
+          MontaEnvio("AT+CSCA=" + ControlChars.Quote + value + ControlChars.Quote + ",145" + vbCrLf)
         Case TipoComunicacao.Hexadecimal
-          MontaEnvio("AT+CSCA=" + Chr(34) + Tx.ASCIItoHex(value) + Chr(34) + ",145" + vbCrLf)
+          MontaEnvio("AT+CSCA=" + ControlChars.Quote + Tx.ASCIItoHex(value) + ControlChars.Quote + ",145" + vbCrLf)
       End Select
     End Set
   End Property
@@ -184,11 +184,11 @@ Public Class SMS
     MontaEnvio("AT+CMGF=1" + vbCrLf) ' Seta codificação para texto direto
     Select Case vTipoComm
       Case TipoComunicacao.Direta
-        MontaEnvio("AT+CMGW=" + Chr(34) + vTelefone + Chr(34) + vbCrLf)
+        MontaEnvio("AT+CMGW=" + ControlChars.Quote + vTelefone + ControlChars.Quote + vbCrLf)
         ' Chr(&H1A) is Ctrl-Z, which ends the message text and makes the modem store it.
         cd = MontaEnvio(vMensagem + Chr(&H1A))
       Case TipoComunicacao.Hexadecimal
-        MontaEnvio("AT+CMGW=" + Chr(34) + Tx.ASCIItoHex(vTelefone) + Chr(34) + vbCrLf)
+        MontaEnvio("AT+CMGW=" + ControlChars.Quote + Tx.ASCIItoHex(vTelefone) + ControlChars.Quote + vbCrLf)
         cd = MontaEnvio(Tx.ASCIItoHex(vMensagem) + Chr(&H1A))
     End Select
     ' The message is first written to storage with AT+CMGW and only sent from there by AT+CMSS,
@@ -231,9 +231,9 @@ Public Class SMS
             Case TipoComunicacao.Direta
               ' The reply looks like +CSCA: "+552191105300",145, and the text between the
               ' space-quote and the quote-comma is taken, giving +552191105300.
-              vResultado = Retorno.Substring(Retorno.IndexOf(" " + Chr(34)) + 2, Retorno.IndexOf(Chr(34) + ",") - Retorno.IndexOf(" " + Chr(34)) - 2)
+              vResultado = Retorno.Substring(Retorno.IndexOf(" " + ControlChars.Quote) + 2, Retorno.IndexOf(ControlChars.Quote + ",") - Retorno.IndexOf(" " + ControlChars.Quote) - 2)
             Case TipoComunicacao.Hexadecimal
-              vResultado = Tx.HexToASCII(Retorno.Substring(Retorno.IndexOf(" " + Chr(34)) + 2, Retorno.IndexOf(Chr(34) + ",") - Retorno.IndexOf(" " + Chr(34)) - 2))
+              vResultado = Tx.HexToASCII(Retorno.Substring(Retorno.IndexOf(" " + ControlChars.Quote) + 2, Retorno.IndexOf(ControlChars.Quote + ",") - Retorno.IndexOf(" " + ControlChars.Quote) - 2))
           End Select
           Exit For
         End If
