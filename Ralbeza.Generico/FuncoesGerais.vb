@@ -148,7 +148,7 @@ Public Class FuncoesGerais
 
         ' Example: "1234567890" weighted gives 231, and 231 Mod 11 = 0, so the check digit is 0
         ' and "12345678900" passes.
-        Dac = Int(CVerif Mod 11)
+        Dac = CVerif Mod 11
 
         ' A remainder of 1 gives 10, whose check digit is 0.
         If Dac <> 0 Then Dac = 11 - Dac
